@@ -16,8 +16,9 @@ Public Class ETKey
         ' Only CheckETKey sets this shared flag; without an earlier check it stays False and the
         ' key is always downloaded.
         If ETKeyExists = False Then
-            Dim WebClient As New WebClient()
-            WebClient.DownloadFile(GenerateETKeyServer.ToString, fs_basepath.ToString & "\etmain\etkey")
+            Using WebClient As New WebClient()
+                WebClient.DownloadFile(GenerateETKeyServer.ToString, fs_basepath.ToString & "\etmain\etkey")
+            End Using
             If My.Computer.FileSystem.FileExists(fs_basepath.ToString & "\etmain\etkey") Then
                 SetAttr(fs_basepath.ToString & "\etmain\etkey", vbReadOnly)
             End If
